@@ -363,7 +363,7 @@ Public Class DBHandel
         On Error Resume Next
         Dim r As Integer
         With DGV
-            Dim ColCaption As String = GetChar("ABCDEFGHIJKLNMOPQRSTUVWXYZ", .Columns.Count)
+            Dim ColCaption As String = GetChar("ABCDEFGHIJKLMNOPQRSTUVWXYZ", .Columns.Count)
             Dim oApp As Object = New Microsoft.Office.Interop.Excel.ApplicationClass
             Dim oWb As Object = oApp.Workbooks.Add()
             oWb.ActiveSheet.Name = "Report"
