@@ -218,7 +218,7 @@ Public Class DBHandel
         decimalPosition = InStr(1, Trim(Str(Amount)), ".", CompareMethod.Text)
         If Val(strNumber) > 0 Then
             If ShowCurrencySign = True Then
-                strGroup = " Ruppes" & Str2
+                strGroup = " Rupees" & Str2
             End If
             While Val(strNumber) > 0
                 Select Case Len(strNumber)
@@ -324,7 +324,7 @@ Public Class DBHandel
             Case 11
                 strGroup = " Eleven"
             Case 12
-                strGroup = " Tweleve"
+                strGroup = " Twelve"
             Case 13
                 strGroup = " Thirteen"
             Case 14
@@ -344,7 +344,7 @@ Public Class DBHandel
             Case 30
                 strGroup = " Thirty"
             Case 40
-                strGroup = " Fourty"
+                strGroup = " Forty"
             Case 50
                 strGroup = " Fifty"
             Case 60
