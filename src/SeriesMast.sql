@@ -1,0 +1,1 @@
+CREATE TABLE SeriesMast (SeriesName VARCHAR(50) PRIMARY KEY, SeriesNo INTEGER)
