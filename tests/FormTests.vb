@@ -9,8 +9,7 @@ Public Class FormTests
         For Each Row As Object() In Rows
             Tbl.Rows.Add(Row)
         Next
-        Dim G As New DataGridView With {.AllowUserToAddRows = False, .BindingContext = New BindingContext, .DataSource = Tbl}
-        Return G
+        Return New DataGridView With {.AllowUserToAddRows = False, .BindingContext = New BindingContext, .DataSource = Tbl}
     End Function
 
     <Fact>
