@@ -154,9 +154,12 @@ Public Class DBHandel
         ' before SeriesName to fit the order of the placeholders.
         Cmd.Parameters.AddWithValue("?", SeriesNo)
         Cmd.Parameters.AddWithValue("?", If(SeriesName, ""))
-        Cmd.ExecuteNonQuery()
+        Try
+            Cmd.ExecuteNonQuery()
+        Finally
+            Cnst.Close()
+        End Try
         Cmd = Nothing
-        Cnst.Close()
         Cnst = Nothing
     End Sub
     ''' <summary>
@@ -200,8 +203,11 @@ Public Class DBHandel
         Dim Cnst As OleDbConnection = New OleDbConnection(Cnstr)
         Cnst.Open()
         Dim Cmdf As OleDbCommand = New OleDbCommand(SQL, Cnst)
-        Cmdf.ExecuteNonQuery()
-        Cnst.Close()
+        Try
+            Cmdf.ExecuteNonQuery()
+        Finally
+            Cnst.Close()
+        End Try
     End Sub
     '*** This function will return any amount into Words
     Public Shared Function AmountInWords(ByVal Amount As Object, ByVal CurrencyStyle As Country, ByVal ShowCurrencySign As Boolean, ByVal PrintOnly As Boolean) As String
@@ -213,7 +219,8 @@ Public Class DBHandel
 
         ' Str puts a leading space before positive numbers, so the result is trimmed. The cases
         ' below cover integer parts of one to nine digits, grouped the Indian way: 2356789 gives
-        ' Twenty Three Lakh Fifty Six Thousand Seven Hundred Eighty Nine.
+        ' Twenty Three Lakh Fifty Six Thousand Seven Hundred Eighty Nine. Digits ahead of the last
+        ' seven in a longer part are read as a number of Crore.
         strNumber = Trim(Str(Fix(Amount)))
         decimalPosition = InStr(1, Trim(Str(Amount)), ".", CompareMethod.Text)
         If Val(strNumber) > 0 Then
@@ -255,6 +262,9 @@ Public Class DBHandel
                     Case 9
                         strGroup = strGroup & GroupText(Left(strNumber, 2))
                         If Val(Left(strNumber, 2)) > 0 Then strGroup = strGroup & " Crore"
+                        strNumber = Right(strNumber, 7)
+                    Case Else
+                        strGroup = strGroup & AmountInWords(Val(Left(strNumber, Len(strNumber) - 7)), CurrencyStyle, False, False) & " Crore"
                         strNumber = Right(strNumber, 7)
                 End Select
             End While
@@ -396,7 +406,7 @@ Public Class DBHandel
                 r = r + 1
             Next
 
-            Dim rg1 As Microsoft.Office.Interop.Excel.Range = oApp.Range("A1:" & ColCaption & r)
+            Dim rg1 As Microsoft.Office.Interop.Excel.Range = oApp.Range("A1:" & ColCaption & r - 1)
             rg1.Borders.Weight = Microsoft.Office.Interop.Excel.XlBorderWeight.xlThin
             rg1.EntireColumn.AutoFit()
 
@@ -431,7 +441,7 @@ Public Class DBHandel
             For T = 0 To .Rows.Count - 1
                 ' Val reads only the leading number in the cell text, so "1,250" counts as 1 and
                 ' text that is not a number counts as 0.
-                Tot = Tot + Val(.Rows(T).Cells(ColNo).Value.ToString)
+                Tot = Tot + Val(Convert.ToString(.Rows(T).Cells(ColNo).Value))
             Next
             Return Tot
         End With
@@ -441,7 +451,7 @@ Public Class DBHandel
         Dim Tot As Double = 0
         With DG
             For J = 0 To .SelectedCells.Count - 1
-                Tot = Tot + Val(.SelectedCells(J).Value.ToString)
+                Tot = Tot + Val(Convert.ToString(.SelectedCells(J).Value))
             Next
         End With
         MsgBox("Total is:" & Tot)

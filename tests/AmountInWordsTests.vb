@@ -7,6 +7,7 @@ Public Class AmountInWordsTests
 
     <Theory>
     <InlineData(123456789, " Twelve Crore Thirty Four Lakh Fifty Six Thousand Seven Hundred Eighty Nine")>
+    <InlineData(1234567890, " One Hundred Twenty Three Crore Forty Five Lakh Sixty Seven Thousand Eight Hundred Ninety")>
     <InlineData(100050, " One Lakh Fifty")>
     <InlineData(12.5, " Twelve And Fifty Paise")>
     <InlineData(12.755, " Twelve And Seventy Five Paise")>

@@ -38,15 +38,19 @@ Public Class FormTests
 
     <Fact>
     Public Sub GetColumnTotalAddsOneColumn()
-        Assert.Equal(13.5, DBHandel.GetColumnTotal(Grid(2, {"a", "1.5"}, {"b", "12"}), 1))
+        Dim G As DataGridView = Grid(2, {"a", "1.5"}, {"b", "12"})
+        G.AllowUserToAddRows = True
+        Assert.Equal(13.5, DBHandel.GetColumnTotal(G, 1))
     End Sub
 
     <Fact>
     Public Sub GetSelectedTotalShowsSumOfSelectedCells()
         Dim G As DataGridView = Grid(2, {"1", "2.5"}, {"4", "8"})
+        G.AllowUserToAddRows = True
         G.ClearSelection()
         G.Rows(0).Cells(1).Selected = True
         G.Rows(1).Cells(0).Selected = True
+        G.Rows(2).Cells(0).Selected = True
         Dim Said As String = Nothing
         Dim T As New Timer With {.Interval = 100}
         AddHandler T.Tick, Sub()
