@@ -19,7 +19,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
     Public Class ApplicationClass
         Public ReadOnly Workbooks As New Workbooks
         Public Selection As Range
-        Private Shown As Boolean
 
         Public ReadOnly Property ActiveSheet As Worksheet
             Get
@@ -40,12 +39,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Public Function InchesToPoints(ByVal Inches As Double) As Double
             Return Inches * 72
         End Function
-        Public Property Visible As Boolean
-            Get
-                Return Shown
-            End Get
+        Public WriteOnly Property Visible As Boolean
             Set(ByVal value As Boolean)
-                Shown = value
                 If value Then ActiveSheet.Show()
             End Set
         End Property
