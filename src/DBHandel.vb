@@ -215,7 +215,6 @@ Public Class DBHandel
         Dim strGroup As String
         Dim decimalPosition As Byte
         Dim strDecimalValue As String
-        Dim Str2 As String
 
         ' Str puts a leading space before positive numbers, so the result is trimmed. The cases
         ' below cover integer parts of one to nine digits, grouped the Indian way: 2356789 gives
@@ -225,7 +224,7 @@ Public Class DBHandel
         decimalPosition = InStr(1, Trim(Str(Amount)), ".", CompareMethod.Text)
         If Val(strNumber) > 0 Then
             If ShowCurrencySign = True Then
-                strGroup = " Rupees" & Str2
+                strGroup = " Rupees"
             End If
             While Val(strNumber) > 0
                 Select Case Len(strNumber)
