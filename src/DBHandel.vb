@@ -102,8 +102,7 @@ Public Class DBHandel
         Dim adp As OleDbDataAdapter = New OleDbDataAdapter(Sql, Cnstr)
         adp.Fill(ds, "Tbl1")
         If ds.Tables("Tbl1").Rows.Count > 0 Then
-            Dim Str As String = ds.Tables("Tbl1").Rows(0).Item(0).ToString
-            Return Str
+            Return ds.Tables("Tbl1").Rows(0).Item(0).ToString
         Else
             Return ""
         End If
